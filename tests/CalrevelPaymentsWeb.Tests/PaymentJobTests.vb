@@ -1,18 +1,13 @@
 Public Class PaymentJobTests
 
     Private Shared Function ToJson(Of T)(value As T) As String
-        Using stream As New MemoryStream()
-            Dim serializer As New DataContractJsonSerializer(GetType(T))
-            serializer.WriteObject(stream, value)
-            Return Encoding.UTF8.GetString(stream.ToArray())
-        End Using
+        Dim stream As New MemoryStream()
+        Call New DataContractJsonSerializer(GetType(T)).WriteObject(stream, value)
+        Return Encoding.UTF8.GetString(stream.ToArray())
     End Function
 
     Private Shared Function FromJson(Of T)(json As String) As T
-        Using stream As New MemoryStream(Encoding.UTF8.GetBytes(json))
-            Dim serializer As New DataContractJsonSerializer(GetType(T))
-            Return CType(serializer.ReadObject(stream), T)
-        End Using
+        Return New DataContractJsonSerializer(GetType(T)).ReadObject(New MemoryStream(Encoding.UTF8.GetBytes(json)))
     End Function
 
     <Fact>
